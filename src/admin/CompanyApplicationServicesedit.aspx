@@ -1,4 +1,4 @@
-<%@ Page Language="VB" MasterPageFile="masterpage.master" AutoEventWireup="false" CodeFile="CompanyApplicationServicesedit.aspx.vb" Inherits="CompanyApplicationServicesedit" CodePage="65001" %>
+<%@ Page Language="VB" MasterPageFile="masterpage.master" AutoEventWireup="true" CodeBehind="CompanyApplicationServicesedit.aspx.vb" Inherits="CompanyApplicationServicesedit" CodePage="65001" %>
 <asp:Content ID="content" ContentPlaceHolderID="Content" Runat="Server">
 <script type="text/javascript">
 <!--

@@ -1,4 +1,4 @@
-<%@ Page Language="VB" MasterPageFile="masterpage.master" AutoEventWireup="true" Codepage="65001" CodeFile="Main_Sliderdelete.aspx.vb" Inherits="Main_Sliderdelete" %>
+<%@ Page Language="VB" MasterPageFile="masterpage.master" AutoEventWireup="true" Codepage="65001" CodeBehind="Main_Sliderdelete.aspx.vb" Inherits="Main_Sliderdelete" %>
 <%@ Import Namespace="System.Web.UI.WebControls" %>
 <%@ Register Src="ewmenu.ascx" TagName="menu" TagPrefix="ew" %>
 <asp:Content ContentPlaceHolderID="Content" runat="server">
