@@ -22,7 +22,7 @@ mkdir -p "$RUN_DIR"
 
 # Build
 dotnet build src/App.vbproj -nologo -v q
-[ -d stubs/SqlServer ] && dotnet build stubs/SqlServer/SqlServer.vbproj -nologo -v q
+dotnet build stubs/SqlServer/SqlServer.vbproj -nologo -v q
 if [ ! -f src/admin/jquery/jquery-1.8.3.js ]; then
     (cd "$RUN_DIR" && npm pack --silent jquery@1.8.3 >/dev/null && tar xzf jquery-1.8.3.tgz package/tmp/jquery.js)
     mkdir -p src/admin/jquery && cp "$RUN_DIR/package/tmp/jquery.js" src/admin/jquery/jquery-1.8.3.js
