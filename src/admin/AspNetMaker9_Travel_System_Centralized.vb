@@ -10,6 +10,8 @@ Public Class AspNetMaker9_Travel_System_Centralized
 
     Public CompanyApplicationServices_Archive As cCompanyApplicationServices_Archive
 
+    Public CompanyApplicationServices_Archive_grid As cCompanyApplicationServices_Archive_grid
+
     Public Users As cUsers
 
     Public MailingList As cMailingList

@@ -1,3 +1,5 @@
+Imports AspNetMaker9_Travel_System_Centralized
+
 ''' <summary>
 ''' Table object of [dbo].[CompanyApplicationServices].
 ''' </summary>
@@ -59,4 +61,11 @@ Public Class cCompanyApplicationServices
         Date_Edit = AddField("Date_Edit")
         KeyField = ComAppServ_ID
     End Sub
+
+    ' Address after a save with the detail table shown: the archive rows of this service
+    Public ReadOnly Property DetailUrl() As String
+        Get
+            Return "CompanyApplicationServices_Archivelist.aspx?showmaster=" & TableVar & "&ComAppServ_ID=" & ew_UrlEncode(ComAppServ_ID.CurrentValue)
+        End Get
+    End Property
 End Class
