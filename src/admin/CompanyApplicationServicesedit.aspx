@@ -1,7 +1,6 @@
 <%@ Page Language="VB" MasterPageFile="masterpage.master" AutoEventWireup="true" CodeBehind="CompanyApplicationServicesedit.aspx.vb" Inherits="CompanyApplicationServicesedit" CodePage="65001" %>
 <asp:Content ID="content" ContentPlaceHolderID="Content" Runat="Server">
 <script type="text/javascript">
-<!--
 var CompanyApplicationServices_edit = new Object();
 
 function CompanyApplicationServices_edit_Validate(fobj) {
@@ -73,7 +72,6 @@ CompanyApplicationServices_edit.ValidateRequired = true; // uses JavaScript vali
 <% Else %>
 CompanyApplicationServices_edit.ValidateRequired = false; // no JavaScript validation
 <% End If %>
-//-->
 </script>
 <p class="aspnetmaker"><%= Language.Phrase("Edit") %>&nbsp;<%= Language.Phrase("TblTypeTABLE") %><%= CompanyApplicationServices.TableCaption %></p>
 <p class="aspnetmaker"><a href="<%= CompanyApplicationServices.ReturnUrl %>"><%= Language.Phrase("GoBack") %></a></p>
