@@ -7,6 +7,8 @@ Public Class CompanyApplicationServicesTests
 
     Private Const Edit As String = "CompanyApplicationServicesedit.aspx"
 
+    Private Const WithArchive As String = Edit & "?ComAppServ_ID=1&showdetail=CompanyApplicationServices_Archive"
+
     Public Sub New(ByVal site As Site)
         Me.Site = site
     End Sub
@@ -33,6 +35,11 @@ Public Class CompanyApplicationServicesTests
         Return Convert.ToString(Site.Scalar(sql))
     End Function
 
+    ' Service 1 and its archive rows as one text
+    Private Function Snapshot() As String
+        Return Value("SELECT (SELECT CompanyID || '|' || Price || '|' || FromDate || '|' || ifnull(Date_Edit, '') FROM CompanyApplicationServices WHERE ComAppServ_ID = 1) || (SELECT group_concat(FromDate || '|' || Price || '|' || IsPaid, ';') FROM CompanyApplicationServices_Archive)")
+    End Function
+
     <Fact>
     Public Sub SeededServiceShowsWithLookupTexts()
         Dim html = Site.Text(Site.Get(Site.Browser(), Edit & "?ComAppServ_ID=2"))
@@ -41,6 +48,7 @@ Public Class CompanyApplicationServicesTests
         Assert.Equal("Hotel Search", Selected(html, "x_ApplicationServiceID"))
         Assert.Equal("EUR", Selected(html, "x_CurrencyID"))
         Assert.Contains("value=""01/03/2024""", html)
+        Assert.DoesNotContain("<%", html)
     End Sub
 
     <Fact>
@@ -78,5 +86,43 @@ Public Class CompanyApplicationServicesTests
         Dim r = Site.Get(Site.Browser("guest"), Edit & "?ComAppServ_ID=1")
         Assert.Equal("CompanyApplicationServiceslist.aspx", Site.Page(r))
         Assert.DoesNotContain("x_ComAppServ_ID", Site.Text(r))
+    End Sub
+
+    <Fact>
+    Public Sub SaveWithArchiveUpdatesServiceAndTwoArchiveRows()
+        Dim browser = Site.Browser()
+        Assert.Contains("name=""key_count"" id=""key_count"" value=""2""", Site.Text(Site.Get(browser, WithArchive)))
+        Dim r = Site.Post(browser, Edit, Form("1", "x_Price", "1750", "key_count", "2",
+            "x1_ArchiveID", "1", "x1_FromDate", "01/01/2022", "x1_ToDate", "31/12/2022", "x1_Price", "1250", "x1_IsPaid", "1", "x1_PayDate", "10/01/2022",
+            "x2_ArchiveID", "2", "x2_FromDate", "02/01/2023", "x2_ToDate", "31/12/2023", "x2_Price", "1350.75", "x2_PayDate", ""))
+        Assert.Equal("CompanyApplicationServices_Archivelist.aspx", Site.Page(r))
+        Assert.Equal("1750", Value("SELECT Price || '' FROM CompanyApplicationServices WHERE ComAppServ_ID = 1"))
+        Assert.Equal("1250|1", Value("SELECT Price || '|' || IsPaid FROM CompanyApplicationServices_Archive WHERE ArchiveID = 1"))
+        Assert.Equal("2023-01-02 00:00:00|0|", Value("SELECT FromDate || '|' || IsPaid || '|' || ifnull(PayDate, '') FROM CompanyApplicationServices_Archive WHERE ArchiveID = 2"))
+    End Sub
+
+    <Fact>
+    Public Sub BadArchiveDateShowsItsMessageAndChangesNothing()
+        Dim browser = Site.Browser()
+        Site.Get(browser, WithArchive)
+        Dim before = Snapshot()
+        Dim html = Site.Text(Site.Post(browser, Edit, Form("1", "x_Price", "1", "key_count", "2",
+            "x1_ArchiveID", "1", "x1_FromDate", "01/01/2022", "x1_ToDate", "31/12/2022", "x1_Price", "2", "x1_PayDate", "",
+            "x2_ArchiveID", "2", "x2_FromDate", "45/01/2023", "x2_ToDate", "31/12/2023", "x2_Price", "3", "x2_PayDate", "")))
+        Assert.Contains("<p class=""ewErrorMessage"">Incorrect date, format = dd/mm/yyyy - From Date</p>", html)
+        Assert.Contains("name=""x2_FromDate"" id=""x2_FromDate"" value=""45/01/2023""", html)
+        Assert.Equal(before, Snapshot())
+    End Sub
+
+    <Fact>
+    Public Sub ArchiveRowOfAnotherServiceRollsTheServiceBack()
+        Dim browser = Site.Browser()
+        Site.Get(browser, WithArchive)
+        Dim before = Snapshot()
+        Dim html = Site.Text(Site.Post(browser, Edit, Form("1", "x_CompanyID", "3", "x_Price", "5", "key_count", "2",
+            "x1_ArchiveID", "1", "x1_FromDate", "01/01/2022", "x1_ToDate", "31/12/2022", "x1_Price", "6", "x1_PayDate", "",
+            "x2_ArchiveID", "3", "x2_FromDate", "01/01/2023", "x2_ToDate", "31/12/2023", "x2_Price", "7", "x2_PayDate", "")))
+        Assert.Contains("No records found", html)
+        Assert.Equal(before, Snapshot())
     End Sub
 End Class
