@@ -493,6 +493,7 @@ Partial Public Class MailingListadd
             If Not MailingList.Remove.FldIsDetailKey Then
                 MailingList.Remove.FormValue = ObjForm.GetValue("x_Remove")
             End If
+            MailingList.MailingID.FormValue = ObjForm.GetValue("x_MailingID")
         End Sub
 
         '
@@ -843,9 +844,9 @@ Partial Public Class MailingListadd
                 ' Field Email
                 MailingList.zEmail.SetDbValue(rsnew, MailingList.zEmail.CurrentValue, DBNull.Value, False)
                 ' Field Active
-                MailingList.Active.SetDbValue(rsnew, If(MailingList.Active.CurrentValue <> "" AndAlso Not IsDBNull(MailingList.Active.CurrentValue), True, False), DBNull.Value, False)
+                MailingList.Active.SetDbValue(rsnew, If(ew_ConvertToBool(MailingList.Active.CurrentValue), True, False), DBNull.Value, False)
                 ' Field Remove
-                MailingList.Remove.SetDbValue(rsnew, If(MailingList.Remove.CurrentValue <> "" AndAlso Not IsDBNull(MailingList.Remove.CurrentValue), True, False), DBNull.Value, False)
+                MailingList.Remove.SetDbValue(rsnew, If(ew_ConvertToBool(MailingList.Remove.CurrentValue), True, False), DBNull.Value, False)
             Catch e As Exception
                 ' If building the new values throws, the exception text is shown and nothing is
                 ' inserted.

@@ -1,3 +1,5 @@
+Imports AspNetMaker9_Travel_System_Centralized
+
 ''' <summary>
 ''' Table object of [dbo].[MailingList].
 ''' </summary>
@@ -32,4 +34,11 @@ Public Class cMailingList
         Remove = AddField("Remove")
         KeyField = MailingID
     End Sub
+
+    ' View page of the current key
+    Public ReadOnly Property ViewUrl() As String
+        Get
+            Return "MailingListview.aspx?MailingID=" & ew_UrlEncode(MailingID.CurrentValue)
+        End Get
+    End Property
 End Class

@@ -313,7 +313,7 @@ Public Class cTEA
     Public Shared Function Encrypt(ByVal data As String, ByVal key As String) As String
         Dim k As UInteger() = KeyWords(key)
         Dim b As Byte() = Text.Encoding.UTF8.GetBytes(Convert.ToString(data))
-        ReDim Preserve b(Math.Max(8, (b.Length + 7) \ 8 * 8) - 1)
+        ReDim Preserve b(Math.Max(8, ((b.Length + 7) \ 8) * 8) - 1)
         Dim sb As New Text.StringBuilder
         For i As Integer = 0 To b.Length - 1 Step 8
             Dim v0 As UInteger = BitConverter.ToUInt32(b, i), v1 As UInteger = BitConverter.ToUInt32(b, i + 4), sum As UInteger = 0
@@ -331,7 +331,7 @@ Public Class cTEA
         Dim k As UInteger() = KeyWords(key)
         data = Convert.ToString(data)
         Dim b(data.Length \ 2 - 1) As Byte
-        For i As Integer = 0 To data.Length \ 16 * 16 - 1 Step 16
+        For i As Integer = 0 To (data.Length \ 16) * 16 - 1 Step 16
             Dim v0 As UInteger = UInteger.Parse(data.Substring(i, 8), Globalization.NumberStyles.HexNumber)
             Dim v1 As UInteger = UInteger.Parse(data.Substring(i + 8, 8), Globalization.NumberStyles.HexNumber)
             Dim sum As UInteger = CUInt((CULng(Delta) * 32UL) And &HFFFFFFFFUL)

@@ -65,6 +65,11 @@ function ew_CheckNumber(value) {
 	return value == "" || /^\s*[+-]?(\d+\.?\d*|\.\d+)([eE][+-]?\d+)?\s*$/.test(value);
 }
 
+// An e-mail address, "" passes
+function ew_CheckEmail(value) {
+	return value == "" || /^[\w.+-]+@[\w-]+(\.[\w-]+)+$/.test(value);
+}
+
 // The row being validated, by field name, for Form_CustomValidate: ew_Row["Price"]
 var ew_Row = {};
 
