@@ -1,3 +1,5 @@
+Imports AspNetMaker9_Travel_System_Centralized
+
 ''' <summary>
 ''' Table object of [dbo].[Client].
 ''' </summary>
@@ -31,5 +33,31 @@ Public Class cClient
         RegisterDate = AddField("RegisterDate")
         UserID = AddField("UserID")
         KeyField = ClientID
+        ExportAll = True ' The printer-friendly view shows all records
     End Sub
+
+    ' Address a click on the column header goes to: ascending, descending once the column is sorted ascending.
+    ' "" (not sortable) in an export
+    Public Function SortUrl(ByVal fld As cField) As String
+        If ew_NotEmpty(Export) Then Return ""
+        Return ew_CurrentPage() & "?order=" & ew_UrlEncode(fld.FldVar) & "&ordertype=" & If(fld.Sort = "ASC", "DESC", "ASC")
+    End Function
+
+    ' Sorts by the field named order (only a field of this table), one field at a time, kept in Session
+    Public Sub UpdateSort(ByVal order As String, ByVal ordertype As String)
+        If Not Fields.Contains(order) Then Exit Sub
+        For Each fld As cField In Fields.Values
+            fld.Sort = If(fld.FldVar = order, If(ordertype = "DESC", "DESC", "ASC"), "")
+        Next
+    End Sub
+
+    ' ORDER BY of the sorted field, "" when none
+    Public ReadOnly Property OrderBy() As String
+        Get
+            For Each fld As cField In Fields.Values
+                If fld.Sort = "ASC" OrElse fld.Sort = "DESC" Then Return " ORDER BY [" & fld.FldName & "] " & fld.Sort
+            Next
+            Return ""
+        End Get
+    End Property
 End Class
