@@ -298,8 +298,8 @@ Public Class Clientlist
             ' Sort from a clicked column header
             If ew_Get("order") <> "" Then Client.UpdateSort(ew_Get("order"), ew_Get("ordertype"))
 
-            ' Export options
-            Dim item As cListOption = ExportOptions.Add("print")
+            ' Export options: the printer-friendly view
+            Dim item As cListOption = ExportOptions.Add()
             item.Body = "<a href=""" & PageUrl & "export=print"">" & Language.Phrase("PrinterFriendly") & "</a>"
             item.Visible = ew_Empty(Client.Export)
         End Sub

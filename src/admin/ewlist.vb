@@ -57,8 +57,6 @@ End Class
 ''' </summary>
 Public Class cListOption
 
-    Public Name As String
-
     Public Body As String = ""
 
     Public Visible As Boolean = True
@@ -73,8 +71,8 @@ Public Class cListOptions
 
     Public Items As New List(Of cListOption)
 
-    Public Function Add(ByVal name As String) As cListOption
-        Dim item As New cListOption With {.Name = name}
+    Public Function Add() As cListOption
+        Dim item As New cListOption
         Items.Add(item)
         Return item
     End Function
