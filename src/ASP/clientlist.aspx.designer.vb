@@ -53,7 +53,7 @@ Public Class Clientlist
                 "<script src=""ewlookup.js"" type=""text/javascript""></script>" & vbCrLf & _
                 "<script language=""JavaScript"" type=""text/javascript"">" & vbCrLf & _
                 "//<!--")
-            __w.Write(vbCrLf & "Client_list.ValidateRequired = true; // uses JavaScript validation" & vbCrLf)
+            __w.Write(vbCrLf & "var Client_list = new ew_Page(""Client_list"");" & vbCrLf & "Client_list.ValidateRequired = true; // uses JavaScript validation" & vbCrLf)
             __w.Write("// -->" & vbCrLf & "</script>" & vbCrLf)
         End If
 

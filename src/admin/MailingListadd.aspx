@@ -1,7 +1,6 @@
 <%@ Page Language="VB" MasterPageFile="masterpage.master" AutoEventWireup="true" CodeBehind="MailingList_add.aspx.vb" Inherits="MailingListadd" CodePage="65001" %>
 <asp:Content ID="content" ContentPlaceHolderID="Content" Runat="Server">
 <script type="text/javascript">
-<!--
 var MailingList_add = new ew_Page("MailingList_add");
 
 // extend page with ValidateForm function
@@ -31,7 +30,6 @@ MailingList_add.ValidateRequired = true; // uses JavaScript validation
 <% Else %>
 MailingList_add.ValidateRequired = false; // no JavaScript validation
 <% End If %>
-//-->
 </script>
 <p class="aspnetmaker ewTitle"><%= Language.Phrase("Add") %>&nbsp;<%= Language.Phrase("TblTypeTABLE") %><%= MailingList.TableCaption %></p>
 <p class="aspnetmaker"><a href="<%= MailingList.ReturnUrl %>"><%= Language.Phrase("GoBack") %></a></p>
