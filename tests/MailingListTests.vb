@@ -28,6 +28,7 @@ Public Class MailingListTests
         Dim html = Site.Text(Site.Get(browser, "MailingListadd.aspx?MailingID=301"))
         Assert.Contains("id=""x_RegisterDate"" value=""20/11/2023""", html)
         Assert.Contains("value=""Copy Source""", html)
+        Assert.DoesNotContain("<%", html)
         Assert.Contains("value=""src@desert.example""", html)
         Assert.Contains("id=""x_Active"" value=""0"" checked", html)
         Assert.Contains("id=""x_Remove"" value=""1"" checked", html)
