@@ -1316,7 +1316,7 @@ Public Class CompanyApplicationServicesedit
                     CompanyApplicationServices.ToDate.SetDbValue(rsnew, ew_UnformatDateTime(CompanyApplicationServices.ToDate.CurrentValue, 7), System.DBNull.Value, CompanyApplicationServices.ToDate.ReadOnly)
 
                     ' Field IsActive
-                    CompanyApplicationServices.IsActive.SetDbValue(rsnew, If(CompanyApplicationServices.IsActive.CurrentValue <> "" AndAlso Not IsDBNull(CompanyApplicationServices.IsActive.CurrentValue), True, False), False, CompanyApplicationServices.IsActive.ReadOnly)
+                    CompanyApplicationServices.IsActive.SetDbValue(rsnew, If(ew_ConvertToBool(CompanyApplicationServices.IsActive.CurrentValue), True, False), False, CompanyApplicationServices.IsActive.ReadOnly)
 
                     ' Field Price
                     CompanyApplicationServices.Price.SetDbValue(rsnew, CompanyApplicationServices.Price.CurrentValue, System.DBNull.Value, CompanyApplicationServices.Price.ReadOnly)
@@ -1325,7 +1325,7 @@ Public Class CompanyApplicationServicesedit
                     CompanyApplicationServices.CurrencyID.SetDbValue(rsnew, CompanyApplicationServices.CurrencyID.CurrentValue, System.DBNull.Value, CompanyApplicationServices.CurrencyID.ReadOnly)
 
                     ' Field IsPaid
-                    CompanyApplicationServices.IsPaid.SetDbValue(rsnew, If(CompanyApplicationServices.IsPaid.CurrentValue <> "" AndAlso Not IsDBNull(CompanyApplicationServices.IsPaid.CurrentValue), True, False), System.DBNull.Value, CompanyApplicationServices.IsPaid.ReadOnly)
+                    CompanyApplicationServices.IsPaid.SetDbValue(rsnew, If(ew_ConvertToBool(CompanyApplicationServices.IsPaid.CurrentValue), True, False), System.DBNull.Value, CompanyApplicationServices.IsPaid.ReadOnly)
 
                     ' Field PayDate
                     CompanyApplicationServices.PayDate.SetDbValue(rsnew, ew_UnformatDateTime(CompanyApplicationServices.PayDate.CurrentValue, 7), System.DBNull.Value, CompanyApplicationServices.PayDate.ReadOnly)
@@ -1350,6 +1350,7 @@ Public Class CompanyApplicationServicesedit
                 Catch ex As Exception
                     FailureMessage = ex.Message
                     rs.Close()
+                    If ew_NotEmpty(CompanyApplicationServices.CurrentDetailTable) Then Conn.RollbackTrans()
                     Return False
                 End Try
                 ' An open SqlDataReader keeps its connection busy, so the reader is closed here
@@ -1389,6 +1390,7 @@ Public Class CompanyApplicationServicesedit
                         End If
                     Catch ex As Exception
                         FailureMessage = ex.Message
+                        If ew_NotEmpty(CompanyApplicationServices.CurrentDetailTable) Then Conn.RollbackTrans()
                         Return False
                     End Try
                 Else
@@ -1400,6 +1402,7 @@ Public Class CompanyApplicationServicesedit
                     Else
                         FailureMessage = Language.Phrase("UpdateCancelled")
                     End If
+                    If ew_NotEmpty(CompanyApplicationServices.CurrentDetailTable) Then Conn.RollbackTrans()
                     bUpdateRow = False
                 End If
             End If

@@ -62,6 +62,13 @@ Public Class CompanyApplicationServicesTests
     End Sub
 
     <Fact>
+    Public Sub NoOptionStoresActiveAndPaidAsFalse()
+        Site.Execute("UPDATE CompanyApplicationServices SET IsActive = 1, IsPaid = 1 WHERE ComAppServ_ID = 2")
+        Site.Post(Site.Browser(), Edit, Form("2", "x_IsActive", "0", "x_IsPaid", "0"))
+        Assert.Equal("0|0", Value("SELECT IsActive || '|' || IsPaid FROM CompanyApplicationServices WHERE ComAppServ_ID = 2"))
+    End Sub
+
+    <Fact>
     Public Sub EmptyRequiredFieldAndBadDateShowBothAndChangeNothing()
         Dim before = Value("SELECT CompanyID || FromDate || Price FROM CompanyApplicationServices WHERE ComAppServ_ID = 2")
         Dim html = Site.Text(Site.Post(Site.Browser(), Edit, Form("2", "x_CompanyID", "", "x_FromDate", "31/02/2024", "x_Price", "77")))
@@ -94,7 +101,7 @@ Public Class CompanyApplicationServicesTests
         Assert.Contains("name=""key_count"" id=""key_count"" value=""2""", Site.Text(Site.Get(browser, WithArchive)))
         Dim r = Site.Post(browser, Edit, Form("1", "x_Price", "1750", "key_count", "2",
             "x1_ArchiveID", "1", "x1_FromDate", "01/01/2022", "x1_ToDate", "31/12/2022", "x1_Price", "1250", "x1_IsPaid", "1", "x1_PayDate", "10/01/2022",
-            "x2_ArchiveID", "2", "x2_FromDate", "02/01/2023", "x2_ToDate", "31/12/2023", "x2_Price", "1350.75", "x2_PayDate", ""))
+            "x2_ArchiveID", "2", "x2_FromDate", "02/01/2023", "x2_ToDate", "31/12/2023", "x2_Price", "1350.75", "x2_IsPaid", "0", "x2_PayDate", ""))
         Assert.Equal("CompanyApplicationServices_Archivelist.aspx", Site.Page(r))
         Assert.Equal("1750", Value("SELECT Price || '' FROM CompanyApplicationServices WHERE ComAppServ_ID = 1"))
         Assert.Equal("1250|1", Value("SELECT Price || '|' || IsPaid FROM CompanyApplicationServices_Archive WHERE ArchiveID = 1"))

@@ -227,7 +227,7 @@ Public Class cCompanyApplicationServices_Archive_grid
                 tbl.FromDate.SetDbValue(rsnew, tbl.FromDate.CurrentValue, System.DBNull.Value, tbl.FromDate.ReadOnly)
                 tbl.ToDate.SetDbValue(rsnew, tbl.ToDate.CurrentValue, System.DBNull.Value, tbl.ToDate.ReadOnly)
                 tbl.Price.SetDbValue(rsnew, tbl.Price.CurrentValue, System.DBNull.Value, tbl.Price.ReadOnly)
-                tbl.IsPaid.SetDbValue(rsnew, ew_NotEmpty(tbl.IsPaid.CurrentValue), False, tbl.IsPaid.ReadOnly)
+                tbl.IsPaid.SetDbValue(rsnew, ew_ConvertToBool(tbl.IsPaid.CurrentValue), False, tbl.IsPaid.ReadOnly)
                 tbl.PayDate.SetDbValue(rsnew, tbl.PayDate.CurrentValue, System.DBNull.Value, tbl.PayDate.ReadOnly)
 
                 ' Only a changed row is written
