@@ -53,19 +53,12 @@ Public Class CompanyApplicationServicesTests
 
     <Fact>
     Public Sub SaveStoresTheChangeWithTheEditStamp()
-        Site.Execute("UPDATE CompanyApplicationServices SET UserID_Edit = NULL, Date_Edit = NULL WHERE ComAppServ_ID = 1")
-        Dim r = Site.Post(Site.Browser(), Edit, Form("1", "x_ApplicationID", "2", "x_ApplicationServiceID", "4", "x_Price", "99.5", "x_FromDate", "02/03/2024"))
+        Site.Execute("UPDATE CompanyApplicationServices SET UserID_Edit = NULL, Date_Edit = NULL, IsActive = 1, IsPaid = 1 WHERE ComAppServ_ID = 1")
+        Dim r = Site.Post(Site.Browser(), Edit, Form("1", "x_ApplicationID", "2", "x_ApplicationServiceID", "4", "x_Price", "99.5", "x_FromDate", "02/03/2024", "x_IsActive", "0", "x_IsPaid", "0"))
         Assert.Equal("CompanyApplicationServiceslist.aspx", Site.Page(r))
-        Assert.Equal("4|99.5|2024-03-02 00:00:00|1", Value("SELECT ApplicationServiceID || '|' || Price || '|' || FromDate || '|' || UserID_Edit FROM CompanyApplicationServices WHERE ComAppServ_ID = 1"))
+        Assert.Equal("4|99.5|2024-03-02 00:00:00|1|0|0", Value("SELECT ApplicationServiceID || '|' || Price || '|' || FromDate || '|' || UserID_Edit || '|' || IsActive || '|' || IsPaid FROM CompanyApplicationServices WHERE ComAppServ_ID = 1"))
         Dim stamp As DateTime = DateTime.Parse(Value("SELECT Date_Edit FROM CompanyApplicationServices WHERE ComAppServ_ID = 1"))
         Assert.InRange(stamp, DateTime.Now.AddMinutes(-10), DateTime.Now.AddMinutes(1))
-    End Sub
-
-    <Fact>
-    Public Sub NoOptionStoresActiveAndPaidAsFalse()
-        Site.Execute("UPDATE CompanyApplicationServices SET IsActive = 1, IsPaid = 1 WHERE ComAppServ_ID = 2")
-        Site.Post(Site.Browser(), Edit, Form("2", "x_IsActive", "0", "x_IsPaid", "0"))
-        Assert.Equal("0|0", Value("SELECT IsActive || '|' || IsPaid FROM CompanyApplicationServices WHERE ComAppServ_ID = 2"))
     End Sub
 
     <Fact>

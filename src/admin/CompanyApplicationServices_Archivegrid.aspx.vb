@@ -1,5 +1,3 @@
-Imports AspNetMaker9_Travel_System_Centralized
-
 ''' <summary>
 ''' Grid page of the archive rows of one CompanyApplicationServices row. The edit page runs it by
 ''' Server.Execute inside its form: in grid-edit mode each archive row is a set of x{n}_ inputs, and

@@ -1,5 +1,3 @@
-Imports AspNetMaker9_Travel_System_Centralized
-
 ''' <summary>
 ''' Table object of [dbo].[CompanyApplicationServices].
 ''' </summary>

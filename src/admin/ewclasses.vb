@@ -1,5 +1,3 @@
-Imports AspNetMaker9_Travel_System_Centralized
-
 ''' <summary>
 ''' Database connection of one request. The temporary reader and each GetDataReader reader get a
 ''' connection of their own, so statements (and the transaction) of the main connection can run
@@ -50,7 +48,7 @@ Public Class cConnection
     ' The one temporary reader; the previous one is closed first
     Public Function GetTempDataReader(ByVal sql As String) As SqlDataReader
         CloseTempDataReader()
-        m_TempReader = New SqlCommand(sql, NewConnection()).ExecuteReader(CommandBehavior.CloseConnection)
+        m_TempReader = GetDataReader(sql)
         Return m_TempReader
     End Function
 

@@ -1,5 +1,3 @@
-Imports AspNetMaker9_Travel_System_Centralized
-
 ''' <summary>
 ''' One button of the pager: whether it leads somewhere and the first record number of its page.
 ''' </summary>

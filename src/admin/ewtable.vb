@@ -1,5 +1,3 @@
-Imports AspNetMaker9_Travel_System_Centralized
-
 ''' <summary>
 ''' One field of a table object: its values on the page, its attributes and its captions.
 ''' </summary>
