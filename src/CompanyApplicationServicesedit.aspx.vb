@@ -116,7 +116,7 @@ Public Class CompanyApplicationServicesedit
             Set(ByVal v As String)
                 ' The setter appends to the stored message through ew_AddMessage instead of
                 ' replacing it, so several messages from one request are shown together.
-                Dim msg As String = CType(HttpContext.Current.Session("Travel_System_Centralized_Message"), String)
+                Dim msg As String = HttpContext.Current.Session("Travel_System_Centralized_Message")
                 ew_AddMessage(msg, v)
                 HttpContext.Current.Session("Travel_System_Centralized_Message") = msg
             End Set

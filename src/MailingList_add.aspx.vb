@@ -827,10 +827,7 @@ Partial Public Class MailingListadd
         ' Add record
         Function AddRow(ByVal RsOld As OrderedDictionary) As Boolean
             Dim bInsertRow As Boolean = False
-            Dim drRs As SqlDataReader
             Dim rsnew As OrderedDictionary = New OrderedDictionary
-            Dim sFilter As String = ""
-            drRs = Nothing
             Try
 
                 ' Field RegisterDate

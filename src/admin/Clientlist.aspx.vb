@@ -92,7 +92,7 @@ Public Class Clientlist
                 Return HttpContext.Current.Session("Travel_System_Centralized_Message")
             End Get
             Set(ByVal v As String)
-                Dim msg As String = CType(HttpContext.Current.Session("Travel_System_Centralized_Message"), String)
+                Dim msg As String = HttpContext.Current.Session("Travel_System_Centralized_Message")
                 ew_AddMessage(msg, v)
                 HttpContext.Current.Session("Travel_System_Centralized_Message") = msg
             End Set

@@ -316,7 +316,7 @@ Public Class cTEA
         For i As Integer = 0 To b.Length - 1 Step 8
             Dim v0 As UInteger = BitConverter.ToUInt32(b, i), v1 As UInteger = BitConverter.ToUInt32(b, i + 4), sum As UInteger = 0
             For r As Integer = 1 To 32
-                sum = CUInt((CULng(sum) + Delta) And &HFFFFFFFFUL)
+                sum = Add(sum, Delta)
                 v0 = Add(v0, Add(v1 << 4, k(0)) Xor Add(v1, sum) Xor Add(v1 >> 5, k(1)))
                 v1 = Add(v1, Add(v0 << 4, k(2)) Xor Add(v0, sum) Xor Add(v0 >> 5, k(3)))
             Next

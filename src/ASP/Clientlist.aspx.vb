@@ -1,7 +1,5 @@
 Option Explicit On
 
-Imports AspNetMaker9_Travel_System_Centralized
-
 Namespace ASP
 
 <System.Runtime.CompilerServices.CompilerGlobalScope()> _
@@ -375,7 +373,7 @@ Public Class Clientlist
             End If 'End of else rs has rows
 
             ' Initialize aggregate
-            Client.RowType = 6
+            Client.RowType = EW_ROWTYPE_AGGREGATEINIT
             Client.ResetAttrs()
             Client_list.RenderRow()
             Client_list.RowCnt = 0
@@ -400,7 +398,7 @@ Public Class Clientlist
                     End If
 
                     ' Render row
-                    Client.RowType = 1 ' Render view
+                    Client.RowType = EW_ROWTYPE_VIEW ' Render view
                     ew_SetAttr(Client.RowAttrs, New String(2, 1) {{"onmouseover", "ew_MouseOver(event, this);"}, {"onmouseout", "ew_MouseOut(event, this);"}, {"onclick", "ew_Click(event, this);"}})
                     Client_list.RenderRow()
 
